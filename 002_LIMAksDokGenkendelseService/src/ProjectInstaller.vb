@@ -1,0 +1,65 @@
+Imports System.ComponentModel
+Imports System.Configuration.Install
+
+''' <summary>
+''' Installs the service to run as LocalSystem and to start automatically. ServiceName matches the
+''' name the service class sets for itself.
+''' </summary>
+<RunInstaller(True)> Public Class ProjectInstaller
+    Inherits System.Configuration.Install.Installer
+
+#Region " Windows Form Designer generated code "
+
+    'Required by the Component Designer
+    Private components As System.ComponentModel.IContainer
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Component Designer.
+        InitializeComponent()
+
+    End Sub
+
+    'Installer overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Component Designer
+    'It can be modified using the Component Designer.  Do not modify it
+    'using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.ServiceProcessInstaller1 = New System.ServiceProcess.ServiceProcessInstaller
+        Me.ServiceInstaller1 = New System.ServiceProcess.ServiceInstaller
+        '
+        'ServiceProcessInstaller1
+        '
+        Me.ServiceProcessInstaller1.Account = System.ServiceProcess.ServiceAccount.LocalSystem
+        Me.ServiceProcessInstaller1.Username = Nothing
+        Me.ServiceProcessInstaller1.Password = Nothing
+        '
+        'ServiceInstaller1
+        '
+        Me.ServiceInstaller1.ServiceName = "LIMAksDokGenkendelse"
+        Me.ServiceInstaller1.StartType = System.ServiceProcess.ServiceStartMode.Automatic
+        '
+        'ProjectInstaller
+        '
+        Me.Installers.AddRange(New System.Configuration.Install.Installer() {Me.ServiceProcessInstaller1, Me.ServiceInstaller1})
+
+    End Sub
+
+    Friend WithEvents ServiceProcessInstaller1 As System.ServiceProcess.ServiceProcessInstaller
+    Friend WithEvents ServiceInstaller1 As System.ServiceProcess.ServiceInstaller
+
+#End Region
+
+End Class
