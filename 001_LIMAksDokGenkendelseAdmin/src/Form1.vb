@@ -106,7 +106,7 @@ Public Class Form1
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         'Åbn logfilen:
         Dim linkCall As New System.Diagnostics.Process
-        linkCall.StartInfo.FileName = tbScandoksti.Text.TrimEnd("\") + "\LIMAksDokGenkendelse.log"
+        linkCall.StartInfo.FileName = tbLogfilsti.Text.TrimEnd("\") + "\LIMAksDokGenkendelse.log"
         linkCall.Start()
 
     End Sub

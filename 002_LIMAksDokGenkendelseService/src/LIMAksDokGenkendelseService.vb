@@ -21,7 +21,6 @@ Public Class LIMAksDokGenkendelseService
 
     Friend WithEvents Timer1 As Timers.Timer
     Dim MIA3ODBCConn As New OdbcConnection
-    Dim MIA3OleDbConn As New OleDbConnection
     Dim aktuelBesked As String
     Dim scandoksti As String
 
@@ -112,7 +111,7 @@ Public Class LIMAksDokGenkendelseService
         Dim AktFilnavn As String
         Dim DokOK As Boolean = False
         Dim tiffFilnavn As String
-        Dim exepath As String = System.IO.Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName)
+        Dim exepath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         Dim NewProc As Process
         Dim strmFiler1 As StreamWriter
         Dim exception1 As System.Exception
@@ -230,6 +229,7 @@ Public Class LIMAksDokGenkendelseService
                     If MaxreadString.IndexOf(".mdb") > -1 Then
                         Try
                             ' The Jet 4.0 provider is only available to 32-bit processes.
+                            Dim MIA3OleDbConn As New OleDbConnection
                             MIA3OleDbConn.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source = " & MaxreadString
                             MIA3OleDbConn.Open()
 
