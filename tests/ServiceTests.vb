@@ -18,7 +18,7 @@ Public Class ServiceTests
     Public Sub New()
         NulstilRegistrering()
         ' The folder "c:" stands in for drive C: of the service's fixed log.
-        For Each mappe As String In {scan, ej, "log", "common", "c:"}
+        For Each mappe As String In {"scan", "ej", "log", "common", "c:"}
             Directory.CreateDirectory(Path.Combine(rod, mappe))
         Next
         Directory.SetCurrentDirectory(rod)
