@@ -14,6 +14,7 @@ Public Class ServiceTests
     Private ReadOnly scan As String = Path.Combine(rod, "scan")
     Private ReadOnly ej As String = Path.Combine(rod, "ej")
     Private ReadOnly sag As String = Path.Combine(rod, "common", "sager for 12", "sag 7+5", "Importerede dokumenter")
+    Private ReadOnly service As New LIMAksDokGenkendelseService.LIMAksDokGenkendelseService()
 
     Public Sub New()
         NulstilRegistrering()
@@ -88,9 +89,8 @@ Public Class ServiceTests
         File.WriteAllText(Path.Combine(scan, navn), pdf.ToString())
     End Sub
 
-    ''' <summary>One pass of the service, as its timer runs it.</summary>
+    ''' <summary>One pass of the same service, as its timer runs it.</summary>
     Private Sub KoerPass()
-        Dim service As New LIMAksDokGenkendelseService.LIMAksDokGenkendelseService()
         Dim flag As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
         ' Its own timer would start a pass of its own a minute later.
         service.GetType().GetProperty("Timer1", flag).GetValue(service).Enabled = False
@@ -103,6 +103,12 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub GyldigKodeArkiveresISagensMappe()
+        ' A query that fails on an open connection must not block the passes after it.
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", "DSN=MIAMYSQL_3;DATABASE=information_schema")
+        LavPdf("brev1.pdf", "1234-5-6-7-8")
+        KoerPass()
+        Assert.True(File.Exists(Path.Combine(scan, "brev1.pdf")))
+        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", "DSN=MIAMYSQL_3")
         ' The same code a second time gets the next free suffix.
         For Each nummer As Integer In {1, 2}
             LavPdf("brev" & nummer & ".pdf", "1234-5-6-7-8")

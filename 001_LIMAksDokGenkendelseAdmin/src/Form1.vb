@@ -124,6 +124,7 @@ Public Class Form1
         Catch ex As Exception
             labelStatus.Text = "Status på servicen: " + ex.Message + " - kør evt. setup.cmd"
         End Try
+        sc.Dispose()
 
     End Sub
 

@@ -158,6 +158,7 @@ Public Class LIMAksDokGenkendelseService
             NewProc.Start()
             ' Must wait so the TIFF exists before the barcode is read.
             NewProc.WaitForExit()
+            NewProc.Dispose()
             '********* /Konverterer til Tiff-fil (pdftoimage.exe) *********************
         Catch exception1
             LogfilBesked(filnavn & ": Konvertering til tiff-fil mislykkedes med fejlen: " & exception1.Message)
@@ -221,15 +222,17 @@ Public Class LIMAksDokGenkendelseService
                             ValidStregkode = True
                             MIA3ODBCConn.Close()
                         Catch execption2
+                            MIA3ODBCConn.Close()
                             LogfilBesked(filnavn & ": Kunne ikke forbinde til ODBC-link " & MaxreadString)
                             LogfilBesked(execption2.Message)
                         End Try
                     End If
 
                     If MaxreadString.IndexOf(".mdb") > -1 Then
+                        Dim MIA3OleDbConn As OleDbConnection = Nothing
                         Try
                             ' The Jet 4.0 provider is only available to 32-bit processes.
-                            Dim MIA3OleDbConn As New OleDbConnection
+                            MIA3OleDbConn = New OleDbConnection
                             MIA3OleDbConn.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source = " & MaxreadString
                             MIA3OleDbConn.Open()
 
@@ -240,6 +243,7 @@ Public Class LIMAksDokGenkendelseService
                             MIA3OleDbConn.Close()
 
                         Catch exception3
+                            If MIA3OleDbConn IsNot Nothing Then MIA3OleDbConn.Close()
                             LogfilBesked(filnavn & ": Kunne ikke forbinde til Access-filen " & MaxreadString)
 
                         End Try
@@ -253,6 +257,11 @@ Public Class LIMAksDokGenkendelseService
 
                     ' Fill creates the table even when no row matches. Only the first row is used.
                     If DataSti.Tables(0).Rows.Count <> 0 Then
+                        If My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "ScandokStiMIA3CommonFolder", Nothing) Is Nothing Then
+                            ' Without the common folder the path would be relative to the working folder.
+                            LogfilBesked(filnavn & ": ScandokStiMIA3CommonFolder mangler i registry.")
+                            Exit Try
+                        End If
                         ' The common folder value is a prefix, so it must end with "\". A "/" in
                         ' the case number becomes "+", since it would otherwise split the path.
                         ' For example, firm "12" and case "7/5" give "...sager for 12\sag
