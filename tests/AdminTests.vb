@@ -9,8 +9,6 @@ Imports LIMAksDokGenkendelseAdmin
 ''' database prompts, the folder boxes, Afslut and the status line.
 ''' </summary>
 Public Class AdminTests
-    Const LIMA As String = "HKEY_LOCAL_MACHINE\Software\jallanix\LIMA"
-
     Public Sub New()
         NulstilRegistrering()
     End Sub

@@ -104,11 +104,11 @@ Public Class ServiceTests
     <Fact>
     Public Sub GyldigKodeArkiveresISagensMappe()
         ' A query that fails on an open connection must not block the passes after it.
-        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", "DSN=MIAMYSQL_3;DATABASE=information_schema")
+        Registry.SetValue(LIMA, "MIA3ApplikationDB", "DSN=MIAMYSQL_3;DATABASE=information_schema")
         LavPdf("brev1.pdf", "1234-5-6-7-8")
         KoerPass()
         Assert.True(File.Exists(Path.Combine(scan, "brev1.pdf")))
-        Registry.SetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", "DSN=MIAMYSQL_3")
+        Registry.SetValue(LIMA, "MIA3ApplikationDB", "DSN=MIAMYSQL_3")
         ' The same code a second time gets the next free suffix.
         For Each nummer As Integer In {1, 2}
             LavPdf("brev" & nummer & ".pdf", "1234-5-6-7-8")

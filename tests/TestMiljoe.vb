@@ -7,6 +7,7 @@ Imports Microsoft.Win32
 ''' </summary>
 Module TestMiljoe
 
+    Friend Const LIMA As String = "HKEY_LOCAL_MACHINE\Software\jallanix\LIMA"
     Private ReadOnly registrering As String = NyMappe()
 
     Function NyMappe() As String
