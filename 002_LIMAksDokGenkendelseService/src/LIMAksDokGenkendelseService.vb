@@ -126,10 +126,10 @@ Public Class LIMAksDokGenkendelseService
 
 
         Dim ODBCdataadapt1 As Odbc.OdbcDataAdapter
-        Dim execption2 As System.Exception
+        Dim exception2 As System.Exception
         Dim OleDBdataadapt1 As OleDbDataAdapter
         Dim exception3 As System.Exception
-        Dim Importringssti As String
+        Dim Importeringssti As String
         Dim exception5 As System.Exception
         Dim LogfilUdtr As String
         Dim dokteller As Integer
@@ -221,10 +221,10 @@ Public Class LIMAksDokGenkendelseService
                             ' the filing.
                             ValidStregkode = True
                             MIA3ODBCConn.Close()
-                        Catch execption2
+                        Catch exception2
                             MIA3ODBCConn.Close()
                             LogfilBesked(filnavn & ": Kunne ikke forbinde til ODBC-link " & MaxreadString)
-                            LogfilBesked(execption2.Message)
+                            LogfilBesked(exception2.Message)
                         End Try
                     End If
 
@@ -266,17 +266,17 @@ Public Class LIMAksDokGenkendelseService
                         ' the case number becomes "+", since it would otherwise split the path.
                         ' For example, firm "12" and case "7/5" give "...sager for 12\sag
                         ' 7+5\Importerede dokumenter".
-                        Importringssti = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "ScandokStiMIA3CommonFolder", Nothing) & "sager for " & DataSti.Tables(0).Rows(0)("firmanummer").ToString.Trim(" "c) & "\sag " & DataSti.Tables(0).Rows(0)("sagsnummer").ToString.Trim(" "c).Replace("/", "+") & "\Importerede dokumenter"
+                        Importeringssti = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "ScandokStiMIA3CommonFolder", Nothing) & "sager for " & DataSti.Tables(0).Rows(0)("firmanummer").ToString.Trim(" "c) & "\sag " & DataSti.Tables(0).Rows(0)("sagsnummer").ToString.Trim(" "c).Replace("/", "+") & "\Importerede dokumenter"
 
                         Try
                             ' Failures here are ignored and the Exists check below decides. An
                             ' existing folder is not an error.
-                            IO.Directory.CreateDirectory(Importringssti)
+                            IO.Directory.CreateDirectory(Importeringssti)
                         Catch exception5
                         End Try
 
-                        If IO.Directory.Exists(Importringssti) Then
-                            LogfilUdtr = filnavn & " flyttet til " & Importringssti & "\"
+                        If IO.Directory.Exists(Importeringssti) Then
+                            LogfilUdtr = filnavn & " flyttet til " & Importeringssti & "\"
 
                             ' Steps over the pairs: with five fields Teller is 1, then 3.
                             For Teller = 1 To StregkodeTekst.Length - 2 Step 2
@@ -291,11 +291,11 @@ Public Class LIMAksDokGenkendelseService
                                 ' Finds the first unused suffix so earlier copies are never
                                 ' overwritten. With -1 and -2 present, the copy gets -3. The
                                 ' fields are numeric, so ".pdf" occurs only at the end.
-                                Do While IO.File.Exists(Importringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
+                                Do While IO.File.Exists(Importeringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
                                     dokteller += 1
                                 Loop
 
-                                IO.File.Copy(filnavn, Importringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
+                                IO.File.Copy(filnavn, Importeringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
                                 DokOK = True
 
                                 If Teller > 1 Then
@@ -311,7 +311,7 @@ Public Class LIMAksDokGenkendelseService
                             ' under new suffixes.
                             IO.File.Delete(filnavn)
                         Else
-                            LogfilBesked(filnavn & ": Mappen " & Importringssti & " ikke fundet.")
+                            LogfilBesked(filnavn & ": Mappen " & Importeringssti & " ikke fundet.")
                         End If
                     Else
                         LogfilBesked(filnavn & ": Fandt ikke MLSPFirma.firmanummer og MLSPSag.sagsnummer i MIA3 databasen ud fra skannet SagsIdent " & StregkodeTekst(0))
