@@ -122,7 +122,7 @@ Public Class LIMAksDokGenkendelseService
         Dim TaleElement As String
         Dim ValidStregkode As Boolean
         Dim DataSti As Data.DataSet
-        Dim MaxreadString As String
+        Dim MIA3ApplikationDB As String
 
 
         Dim ODBCdataadapt1 As Odbc.OdbcDataAdapter
@@ -139,7 +139,7 @@ Public Class LIMAksDokGenkendelseService
         Dim Teller As Integer
         Dim exception6 As System.Exception
 
-        Dim LogfilStr As String
+        Dim KopiFilnavn As String
 
         Try
             ' ********* Konverterer til Tiff-fil *********************
@@ -204,11 +204,11 @@ Public Class LIMAksDokGenkendelseService
                     ' The value picks the backend. If it contains "DSN=" it is an ODBC connection
                     ' string; if it contains ".mdb" it is the path to an Access file. If both
                     ' match, both queries add rows to the same DataSet.
-                    MaxreadString = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", Nothing)
+                    MIA3ApplikationDB = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", Nothing)
 
-                    If MaxreadString.IndexOf("DSN=") > -1 Then
+                    If MIA3ApplikationDB.IndexOf("DSN=") > -1 Then
                         Try
-                            MIA3ODBCConn.ConnectionString = MaxreadString
+                            MIA3ODBCConn.ConnectionString = MIA3ApplikationDB
                             MIA3ODBCConn.Open()
 
                             ODBCdataadapt1 = New Odbc.OdbcDataAdapter("SELECT MLSPSag.sagsnummer, MLSPFirma.firmanummer FROM ((MLSPSag INNER JOIN MFirmaForhold ON MLSPSag.firmaforholdID = MFirmaForhold.ID) INNER JOIN MLSPPersonale ON MFirmaForhold.sagsansvarligID = MLSPPersonale.ID) INNER JOIN MLSPFirma ON MLSPPersonale.firmaID = MLSPFirma.ID where MLSPSag.SagsIdent=?", MIA3ODBCConn)
@@ -223,17 +223,17 @@ Public Class LIMAksDokGenkendelseService
                             MIA3ODBCConn.Close()
                         Catch exception2
                             MIA3ODBCConn.Close()
-                            LogfilBesked(filnavn & ": Kunne ikke forbinde til ODBC-link " & MaxreadString)
+                            LogfilBesked(filnavn & ": Kunne ikke forbinde til ODBC-link " & MIA3ApplikationDB)
                             LogfilBesked(exception2.Message)
                         End Try
                     End If
 
-                    If MaxreadString.IndexOf(".mdb") > -1 Then
+                    If MIA3ApplikationDB.IndexOf(".mdb") > -1 Then
                         Dim MIA3OleDbConn As OleDbConnection = Nothing
                         Try
                             ' The Jet 4.0 provider is only available to 32-bit processes.
                             MIA3OleDbConn = New OleDbConnection
-                            MIA3OleDbConn.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source = " & MaxreadString
+                            MIA3OleDbConn.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source = " & MIA3ApplikationDB
                             MIA3OleDbConn.Open()
 
                             OleDBdataadapt1 = New OleDbDataAdapter("SELECT MLSPSag.sagsnummer, MLSPFirma.firmanummer FROM ((MLSPSag INNER JOIN MFirmaForhold ON MLSPSag.firmaforholdID = MFirmaForhold.ID) INNER JOIN MLSPPersonale ON MFirmaForhold.sagsansvarligID = MLSPPersonale.ID) INNER JOIN MLSPFirma ON MLSPPersonale.firmaID = MLSPFirma.ID where MLSPSag.SagsIdent=?", MIA3OleDbConn)
@@ -244,7 +244,7 @@ Public Class LIMAksDokGenkendelseService
 
                         Catch exception3
                             If MIA3OleDbConn IsNot Nothing Then MIA3OleDbConn.Close()
-                            LogfilBesked(filnavn & ": Kunne ikke forbinde til Access-filen " & MaxreadString)
+                            LogfilBesked(filnavn & ": Kunne ikke forbinde til Access-filen " & MIA3ApplikationDB)
 
                         End Try
                     End If
@@ -285,23 +285,23 @@ Public Class LIMAksDokGenkendelseService
                                 KodeAndenIdent = StregkodeTekst(Teller)
                                 KodeNrIdent = StregkodeTekst(Teller + 1)
 
-                                LogfilStr = "SagID" & KodeSagsIdent & "-" & KodeAndenIdent & "-" & KodeNrIdent & ".pdf"
+                                KopiFilnavn = "SagID" & KodeSagsIdent & "-" & KodeAndenIdent & "-" & KodeNrIdent & ".pdf"
 
                                 dokteller = 1
                                 ' Finds the first unused suffix so earlier copies are never
                                 ' overwritten. With -1 and -2 present, the copy gets -3. The
                                 ' fields are numeric, so ".pdf" occurs only at the end.
-                                Do While IO.File.Exists(Importeringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
+                                Do While IO.File.Exists(Importeringssti & "\" & KopiFilnavn.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
                                     dokteller += 1
                                 Loop
 
-                                IO.File.Copy(filnavn, Importeringssti & "\" & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
+                                IO.File.Copy(filnavn, Importeringssti & "\" & KopiFilnavn.Replace(".pdf", "-" & dokteller.ToString & ".pdf"))
                                 DokOK = True
 
                                 If Teller > 1 Then
                                     LogfilUdtr = LogfilUdtr & ","
                                 End If
-                                LogfilUdtr = LogfilUdtr & LogfilStr.Replace(".pdf", "-" & dokteller.ToString & ".pdf")
+                                LogfilUdtr = LogfilUdtr & KopiFilnavn.Replace(".pdf", "-" & dokteller.ToString & ".pdf")
                             Next
 
                             LogfilBesked(LogfilUdtr)
