@@ -169,8 +169,8 @@ Public Class LIMAksDokGenkendelseService
 
         AktFilnavn = filnavn.Substring(filnavn.LastIndexOf("\") + 1).ToLower
         ' Must match the name the converter gives the page. For example, "C:\Scan\Brev.PDF" gives
-        ' "brev" & "00" & "001.tif" = "brev00001.tif" in the executable's folder.
-        tiffFilnavn = exepath & "\" & AktFilnavn.Remove(AktFilnavn.IndexOf(".pdf")) & "00" & "001.tif"
+        ' "brev00001.tif" in the executable's folder.
+        tiffFilnavn = exepath & "\" & AktFilnavn.Remove(AktFilnavn.IndexOf(".pdf")) & "00001.tif"
 
         Try
             reader = New BarCodeReader(tiffFilnavn)
