@@ -14,14 +14,14 @@ Public Class Form1
         'Efter load: Spørg efter MIA-sti og gem i registry, hvis ikke denne eksisterer:
         If (My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\jallanix\LIMA", "MIA3ApplikationDB", Nothing) Is Nothing) Then
             'Først, hent input om hvilken metode der vælges:
-            Dim shortList As String
+            Dim databaseValg As String
             Do
                 ' InputBox returns "" on Cancel, which is neither "1" nor "2", so Cancel just asks
                 ' again. Only a valid choice leaves this loop.
-                shortList = InputBox("Ønsker du at forbinde til MIA3-databasen via ODBC-link (tast 1) eller direkte til MS Access-database (tast 2)?", "MIA3 databasevalg")
-            Loop Until shortList = "1" Or shortList = "2"
+                databaseValg = InputBox("Ønsker du at forbinde til MIA3-databasen via ODBC-link (tast 1) eller direkte til MS Access-database (tast 2)?", "MIA3 databasevalg")
+            Loop Until databaseValg = "1" Or databaseValg = "2"
             'Spørg efter, om der ønskes ODBC-forbindelsesmuligheden:
-            If (shortList = "1") Then
+            If (databaseValg = "1") Then
                 'Eventuelt ODBC-linknavn:
                 Dim ODBCName As String
                 'Angiver, om der kan oprettes forbindelse til ODBC-link:
@@ -59,7 +59,7 @@ Public Class Form1
                 If (ODBCName = "") Then
                     Application.Exit()
                 End If
-            ElseIf (shortList = "2") Then
+            ElseIf (databaseValg = "2") Then
                 'Tjek om der findes en placering af MIA3Leverance i registry:
                 If (My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\LEC\MIA3", "DatabaseFolder", Nothing) IsNot Nothing) _
                     AndAlso IO.File.Exists(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\LEC\MIA3", "DatabaseFolder", Nothing).ToString() + "\MIAApplikationDB_3.mdb") Then
@@ -129,9 +129,9 @@ Public Class Form1
     End Sub
 
     Private Sub linkLabelServiceAdmin_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkLabelServiceAdmin.LinkClicked
-        Dim linkCall5 As New System.Diagnostics.Process
-        linkCall5.StartInfo.FileName = "Services.msc"
-        linkCall5.Start()
+        Dim linkCall As New System.Diagnostics.Process
+        linkCall.StartInfo.FileName = "Services.msc"
+        linkCall.Start()
 
     End Sub
 
